@@ -603,7 +603,7 @@ namespace Resizer
             foreach (String path in Setting.inputFolderPath)
             {
                 // ルートフォルダを取得
-                String rootPath = path.Substring(0, path.LastIndexOf("\\"));
+                String rootPath = path.Substring(0, path.LastIndexOf(Path.DirectorySeparatorChar));
                 // ファイルリストを取得
                 getFiles(fileList, path, rootPath);
             }
@@ -723,7 +723,7 @@ namespace Resizer
         private bool checkOverWrite(String outputFile)
         {
             // ファイルが存在しない又は、全上書きを確認していない場合
-            String outputFolderPath = outputFile.Substring(0, outputFile.LastIndexOf("\\"));
+            String outputFolderPath = outputFile.Substring(0, outputFile.LastIndexOf(Path.DirectorySeparatorChar));
             // 出力先フォルダが存在しない場合は、作成する。
             if (!System.IO.Directory.Exists(outputFolderPath))
             {

@@ -239,10 +239,10 @@ namespace Resizer
 
         public static string getIniFile()
         {
-            string name = Process.GetCurrentProcess().MainModule.FileName;
-            // The settings file path is the program's folder, cut at the last backslash. For
-            // example "C:\Tools\Resizer.exe" gives "C:\Tools\Resizer.ini".
-            string IniPath = name.Substring(0,name.LastIndexOf("\\")) + "\\Resizer.ini";
+            string name = typeof(Setting).Assembly.Location;
+            // The settings file path is the program's folder, cut at the last directory separator.
+            // For example "C:\Tools\Resizer.exe" gives "C:\Tools\Resizer.ini".
+            string IniPath = name.Substring(0,name.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + "Resizer.ini";
             return IniPath;
         }
 
