@@ -39,10 +39,10 @@ Public Class Form1
             Else
                 num_file_str = num_file.ToString
             End If
-            ' Keeps everything up to and including the last backslash, so the output is written
-            ' beside the original.
-            Dim path As String = file.Remove(file.LastIndexOf("\") + 1, file.Length - file.LastIndexOf("\") - 1)
-            Dim filename As String = file.Remove(0, file.LastIndexOf("\") + 1)
+            ' Keeps everything up to and including the last directory separator, so the output is
+            ' written beside the original.
+            Dim path As String = file.Remove(file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, file.Length - file.LastIndexOf(IO.Path.DirectorySeparatorChar) - 1)
+            Dim filename As String = file.Remove(0, file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             LabelCurrentWork.Text = "Current file: " & filename & " -> " & Me.TextBoxFilename.Text & num_file_str & ".jpg"
             ' Forces a repaint now, since the loop holds the UI thread until DoEvents.
             LabelCurrentWork.Refresh()
