@@ -10,7 +10,7 @@ namespace Resizer
 		/// <summary>
 		/// Setting.resize でリサイズして path に保存する。
 		/// </summary>
-		public virtual void saveImage(Bitmap src, string path)
+		public void saveImage(Bitmap src, string path)
 		{
 			using (Bitmap dest = Setting.resize.resize(src))
 			{
