@@ -35,8 +35,16 @@ namespace resizer
             //loop through the file listing
             for (int i = 0; i < bmps.Length; i++)
             {
-                //asign bitmap value to array based on file listing (loaded into memory so the file is not locked)
-                bmps[i] = new Bitmap(new MemoryStream(File.ReadAllBytes(files[i])));
+                try
+                {
+                    //asign bitmap value to array based on file listing (loaded into memory so the file is not locked)
+                    bmps[i] = (Bitmap)Image.FromStream(new MemoryStream(File.ReadAllBytes(files[i])));
+                }
+                catch (ArgumentException)
+                {
+                    // A matching file that is not an image, such as a .log or .svg file, is skipped.
+                    continue;
+                }
                 // Each bitmap is decoded from a MemoryStream copy of the file bytes, so the file
                 // is not held open and Save can overwrite files[i]. The 800 and 500 copies in this
                 // branch are scaled from the in-memory bmps[i], not from the 2000-wide file just
@@ -62,6 +70,7 @@ namespace resizer
                     newBMP_0.Save(files[i],bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t"+bmps[i].Width.ToString()+"x"+bmps[i].Height.ToString()+"\nresized  =\t"+newBMP_0.Width.ToString()+"x"+newBMP_0.Height.ToString());
+                    newBMP_0.Dispose();
 
                     //operation for resize to width 800 needs to be double for calculation
                     double resize_width_0 = 800 / width * height;
@@ -80,6 +89,7 @@ namespace resizer
                     newBMP_0_0.Save(new_nme_0+"_0"+nme_ext_0, bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t" + bmps[i].Width.ToString() + "x" + bmps[i].Height.ToString() + "\nresized  =\t" + newBMP_0_0.Width.ToString() + "x" + newBMP_0_0.Height.ToString());
+                    newBMP_0_0.Dispose();
 
                     //operation for resize to width 500 needs to be double for calculation
                     double resize_width_1 = 500 / width * height;
@@ -91,6 +101,7 @@ namespace resizer
                     newBMP_0_1.Save(new_nme_0 + "_1" + nme_ext_0, bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t" + bmps[i].Width.ToString() + "x" + bmps[i].Height.ToString() + "\nresized =\t" + newBMP_0_1.Width.ToString() + "x" + newBMP_0_1.Height.ToString());
+                    newBMP_0_1.Dispose();
                 }  
                 else if (bmps[i].Width <=2000 && bmps[i].Width > 800)
                 {
@@ -115,6 +126,7 @@ namespace resizer
                     newBMP_0_0.Save(new_nme_0 + "_0" + nme_ext_0, bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t" + bmps[i].Width.ToString() + "x" + bmps[i].Height.ToString() + "\nresized  =\t" + newBMP_0_0.Width.ToString() + "x" + newBMP_0_0.Height.ToString());
+                    newBMP_0_0.Dispose();
 
                     //operation for resize to width 500 needs to be double for calculation
                     double resize_width_1 = 500 / width * height;
@@ -126,6 +138,7 @@ namespace resizer
                     newBMP_0_1.Save(new_nme_0 + "_1" + nme_ext_0, bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t" + bmps[i].Width.ToString() + "x" + bmps[i].Height.ToString() + "\nresized =\t" + newBMP_0_1.Width.ToString() + "x" + newBMP_0_1.Height.ToString());
+                    newBMP_0_1.Dispose();
                 }
                 else if (bmps[i].Width <= 800 && bmps[i].Width > 500)
                 {
@@ -152,6 +165,7 @@ namespace resizer
                     newBMP_.Save(new_nme + "_1" + nme_ext, bmps[i].RawFormat);
                     //console writeline for comparison
                     Console.WriteLine("original =\t" + bmps[i].Width.ToString() + "x" + bmps[i].Height.ToString() + "\nresized =\t" + newBMP_.Width.ToString() + "x" + newBMP_.Height.ToString());
+                    newBMP_.Dispose();
                 }
                 else
                 {
@@ -160,6 +174,9 @@ namespace resizer
                     //don't do anything to the bitmap file
                 }
 
+                //release the decoded bitmap and its buffer before the next file
+                bmps[i].Dispose();
+                bmps[i] = null;
 
             }
             //console write out for extra manueverability

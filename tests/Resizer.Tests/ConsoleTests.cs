@@ -20,6 +20,7 @@ namespace Resizer.Tests
 				using (Bitmap bitmap = new Bitmap(int.Parse(parts[1]), int.Parse(parts[2])))
 					bitmap.Save(Path.Combine(dir, parts[0]), parts[0].EndsWith("jpg") ? ImageFormat.Jpeg : ImageFormat.Png);
 			}
+			File.WriteAllText(Path.Combine(dir, "sub", "notes.log"), "not an image");
 			byte[] tiny = File.ReadAllBytes(Path.Combine(dir, "tiny.png"));
 			string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ResizerConsole.exe");
 			Process run = Process.Start(new ProcessStartInfo("mono", exe)
@@ -38,7 +39,7 @@ namespace Resizer.Tests
 				using (Image written = Image.FromFile(Path.Combine(dir, parts[0])))
 					Assert.Equal(new Size(int.Parse(parts[1]), int.Parse(parts[2])), written.Size);
 			}
-			Assert.Equal(4 + 5, Directory.GetFiles(dir, "*", SearchOption.AllDirectories).Length);
+			Assert.Equal(5 + 5, Directory.GetFiles(dir, "*", SearchOption.AllDirectories).Length);
 			Assert.Equal(tiny, File.ReadAllBytes(Path.Combine(dir, "tiny.png")));
 			Assert.Contains("done in", printed);
 			Directory.Delete(dir, true);
