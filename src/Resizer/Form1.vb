@@ -16,7 +16,8 @@ Public Class Form1
     Private cancel_process = False
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelectFiles.Click
-        OpenFileDialog1.ShowDialog()
+        ' A cancelled dialog keeps the list as it was.
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim filenames As Array = OpenFileDialog1.FileNames
         ' Sorting makes the numbering follow path order.
         Array.Sort(filenames)
@@ -28,53 +29,65 @@ Public Class Form1
         ' mid-run.
         ButtonOK.Enabled = False
         ButtonSelectFiles.Enabled = False
-        Dim num_file As Integer
-        Dim start_time As DateTime = DateTime.Now
-        For Each file As String In TextBoxFileList.Lines
-            Dim num_file_str As String
-            num_file += 1
-            ' Pads numbers 1 to 9 to two digits so outputs 01 to 99 sort in order.
-            If num_file < 10 Then
-                num_file_str = "0" & num_file.ToString
-            Else
-                num_file_str = num_file.ToString
+        ' ResetForm runs in Finally, so a run that fails still gives the buttons back.
+        Try
+            Dim num_file As Integer
+            Dim start_time As DateTime = DateTime.Now
+            ' The list is read once, so lines edited mid-run through DoEvents change neither the
+            ' files nor the count.
+            Dim file_list As String() = TextBoxFileList.Lines
+            For Each file As String In file_list
+                Dim num_file_str As String
+                num_file += 1
+                ' Pads numbers 1 to 9 to two digits so outputs 01 to 99 sort in order.
+                If num_file < 10 Then
+                    num_file_str = "0" & num_file.ToString
+                Else
+                    num_file_str = num_file.ToString
+                End If
+                ' Keeps everything up to and including the last directory separator, so the output is
+                ' written beside the original.
+                Dim path As String = file.Remove(file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, file.Length - file.LastIndexOf(IO.Path.DirectorySeparatorChar) - 1)
+                Dim filename As String = file.Remove(0, file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
+                LabelCurrentWork.Text = "Current file: " & filename & " -> " & Me.TextBoxFilename.Text & num_file_str & ".jpg"
+                ' Forces a repaint now, since the loop holds the UI thread until DoEvents.
+                LabelCurrentWork.Refresh()
+                Dim original_pic As New Bitmap(file)
+                Dim new_pic As Image = ShrinkImage(original_pic)
+                ' Percentage of files done. For example, 3 of 8 gives 37.5, which is stored as 38.
+                ProgressBar.Value = (num_file / file_list.Length) * 100
+                ProgressBar.Refresh()
+                SaveImage(new_pic, path & Me.TextBoxFilename.Text & num_file_str & ".jpg", TextBoxCompression.Text)
+                original_pic.Dispose()
+                new_pic.Dispose()
+                original_pic = Nothing
+                new_pic = Nothing
+                GC.Collect()
+                Application.DoEvents()
+            Next
+            Dim end_time As DateTime = DateTime.Now
+            Dim elapsed_time As TimeSpan = end_time.Subtract(start_time)
+
+            Dim message As String = "The resizing of " & num_file.ToString & " files took "
+
+            ' A run under one second adds no duration to the message.
+            If elapsed_time.Hours > 0 Then
+                'If it takes hours we think it's so damn wrong that we don't even bother about mills or minutes
+                message &= elapsed_time.Hours.ToString & " hours, " & elapsed_time.Minutes.ToString & " minutes and " & elapsed_time.Seconds.ToString & " seconds."
+            ElseIf elapsed_time.Minutes > 0 Then
+                'If it only takes minutes we think it's quite damn wrong
+                message &= elapsed_time.Minutes.ToString & " minutes and " & elapsed_time.Seconds.ToString & " seconds."
+            ElseIf elapsed_time.Seconds > 0 Then
+                message &= elapsed_time.Seconds.ToString & " seconds."
             End If
-            ' Keeps everything up to and including the last directory separator, so the output is
-            ' written beside the original.
-            Dim path As String = file.Remove(file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, file.Length - file.LastIndexOf(IO.Path.DirectorySeparatorChar) - 1)
-            Dim filename As String = file.Remove(0, file.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
-            LabelCurrentWork.Text = "Current file: " & filename & " -> " & Me.TextBoxFilename.Text & num_file_str & ".jpg"
-            ' Forces a repaint now, since the loop holds the UI thread until DoEvents.
-            LabelCurrentWork.Refresh()
-            Dim original_pic As New Bitmap(file)
-            Dim new_pic As Image = ShrinkImage(original_pic)
-            ' Percentage of files done. For example, 3 of 8 gives 37.5, which is stored as 38.
-            ProgressBar.Value = (num_file / TextBoxFileList.Lines.Length) * 100
-            ProgressBar.Refresh()
-            SaveImage(new_pic, path & Me.TextBoxFilename.Text & num_file_str & ".jpg", TextBoxCompression.Text)
-            original_pic = Nothing
-            new_pic = Nothing
-            GC.Collect()
-            Application.DoEvents()
-        Next
-        Dim end_time As DateTime = DateTime.Now
-        Dim elapsed_time As TimeSpan = end_time.Subtract(start_time)
 
-        Dim message As String = "The resizing of " & num_file.ToString & " files took "
-
-        ' A run under one second adds no duration to the message.
-        If elapsed_time.Hours > 0 Then
-            'If it takes hours we think it's so damn wrong that we don't even bother about mills or minutes
-            message &= elapsed_time.Hours.ToString & " hours, " & elapsed_time.Minutes.ToString & " minutes and " & elapsed_time.Seconds.ToString & " seconds."
-        ElseIf elapsed_time.Minutes > 0 Then
-            'If it only takes minutes we think it's quite damn wrong
-            message &= elapsed_time.Minutes.ToString & " minutes and " & elapsed_time.Seconds.ToString & " seconds."
-        ElseIf elapsed_time.Seconds > 0 Then
-            message &= elapsed_time.Seconds.ToString & " seconds."
-        End If
-
-        MessageBox.Show(message, "Done")
-        ResetForm()
+            MessageBox.Show(message, "Done")
+        Catch ex As Exception
+            ' A file that cannot be loaded or a size that is not a number stops the run here.
+            MessageBox.Show(ex.Message, "Error")
+        Finally
+            ResetForm()
+        End Try
     End Sub
 
     Private Sub ResetForm()
@@ -105,6 +118,8 @@ Public Class Form1
 
         Dim retval As Image = new_pic
 
+        new_temp_pic.Dispose()
+        g.Dispose()
         new_temp_pic = Nothing
         num_newWid = Nothing
         newHeight = Nothing
