@@ -622,12 +622,20 @@ namespace Resizer
                 outputCount++;
                 // A 1x1 bitmap stands in for an image only so that the same naming rule applies.
                 // The source extension then replaces the generated one, so a generated x.jpg for
-                // memo.txt becomes x.txt.
-                String outputFileName = Setting.getOutputFileName(inputFile, new Bitmap(1, 1), outputCount);
-                String extensionName = inputFile.filepath.Substring(inputFile.filepath.LastIndexOf(".") + 1);
-                outputFileName = outputFileName.Substring(0, outputFileName.LastIndexOf("."));
-                outputFileName = outputFileName + "." + extensionName;
+                // memo.txt becomes x.txt, and for memo (no extension) becomes memo.
+                Bitmap placeholder = new Bitmap(1, 1);
+                String outputFileName = Setting.getOutputFileName(inputFile, placeholder, outputCount);
+                placeholder.Dispose();
+                String extensionName = Path.GetExtension(inputFile.filepath);
+                outputFileName = Path.ChangeExtension(outputFileName, null);
+                outputFileName = outputFileName + extensionName;
                 if (!checkOverWrite(outputFileName))
+                {
+                    return;
+                }
+                // A file whose output is the file itself is already in place: copying it onto
+                // itself would empty it.
+                if (outputFileName == inputFile.filepath)
                 {
                     return;
                 }
@@ -649,7 +657,15 @@ namespace Resizer
             }
             catch (Exception)
             {
-                copyTarget(inputFile);
+                // A copy that fails is logged like a conversion that fails, and the run goes on.
+                try
+                {
+                    copyTarget(inputFile);
+                }
+                catch (Exception e)
+                {
+                    writeLog(inputFile.filepath + " : " + e.Message);
+                }
                 return;
             }
             String tempFilePath = null;
@@ -736,6 +752,7 @@ namespace Resizer
                 ConfDlg dlg = new ConfDlg(outputFile);
                 dlg.ShowDialog();
                 ConfDlg.OverwriteConfirmResult result = dlg.getResult();
+                dlg.Dispose();
                 switch (result)
                 {
                     // 上書きする場合
@@ -786,7 +803,14 @@ namespace Resizer
             // Current screen values are saved on close even if no conversion ran, so they come
             // back at the next start.
             applySetting();
-            Setting.writeIniFile();
+            try
+            {
+                Setting.writeIniFile();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, Setting.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+            }
         }
         /// <summary>
         /// 初期化。

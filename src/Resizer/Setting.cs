@@ -279,8 +279,9 @@ namespace Resizer
 			}
 			catch (Exception e)
 			{
-				// A failure is only reported on the console, and the caller is not told.
+				// A failure is reported on the console and handed on to the caller.
 				System.Console.WriteLine(e.Message);
+				throw;
 			}
 			finally
 			{
@@ -311,6 +312,8 @@ namespace Resizer
 					String line = null;
 					while ((line = sr.ReadLine()) != null)
 					{
+						// A blank line or a line without '=' holds no setting and is passed over.
+						if (line.IndexOf("=") < 0) continue;
 						// The key is the text before the first '=' and the value is everything
 						// after it, so "setting.filePattern=a=b" gives the value "a=b".
 						string key = line.Substring(0, line.IndexOf("="));
@@ -334,19 +337,20 @@ namespace Resizer
 					if (fs != null) fs.Close();
 				}
 
-				// The stored algorithm name is mapped back through getInterpolationMode.
-				algorithm = getInterpolationMode((string)hash["setting.algorithm"]);
-				detectSubFolder = bool.Parse((string)hash["setting.detectSubFolder"]);
-				filePattern = (string)hash["setting.filePattern"];
+				// The stored algorithm name is mapped back through getInterpolationMode. A key that a
+				// file cut short lacks takes the default used when there is no file.
+				algorithm = getInterpolationMode((string)hash["setting.algorithm"] ?? "HighQualityBicubic");
+				detectSubFolder = bool.Parse((string)hash["setting.detectSubFolder"] ?? "True");
+				filePattern = (string)hash["setting.filePattern"] ?? "%s\\%f.%E";
 				outputFolderPath = (string)hash["setting.outputFolderPath"];
-				execlusiveTargetCopy = bool.Parse((string)hash["setting.execlusiveTargetCopy"]);
-				jpgSetting.quality = int.Parse((string)hash["setting.jpeg.quality"]);
-				inputFilePattern = (string)hash["setting.inputFilePattern"];
+				execlusiveTargetCopy = bool.Parse((string)hash["setting.execlusiveTargetCopy"] ?? "True");
+				jpgSetting.quality = int.Parse((string)hash["setting.jpeg.quality"] ?? "75");
+				inputFilePattern = (string)hash["setting.inputFilePattern"] ?? "";
 				height = (string)hash["setting.resize.height"];
 				width = (string)hash["setting.resize.width"];
 				// This key differs from the field name and must match the one written in
 				// writeIniFile.
-				specifyOutputFolder = bool.Parse((string)hash["setting.specify.outputFilePath"]);
+				specifyOutputFolder = bool.Parse((string)hash["setting.specify.outputFilePath"] ?? "False");
 
 				// An unknown or absent type leaves resize unchanged.
 				switch ((string)hash["setting.resize.type"])

@@ -160,6 +160,26 @@ namespace Resizer.Tests
 		}
 
 		[Fact]
+		public void ACopyOntoItselfKeepsTheFileAndACopyThatFailsIsLogged()
+		{
+			string input = Path.Combine(dir, "in"), notes = Path.Combine(input, "notes.txt");
+			Directory.CreateDirectory(input);
+			File.WriteAllText(notes, "memo");
+
+			drop(input);
+			Assert.Equal("memo", File.ReadAllText(notes));
+			Assert.Equal(new[] { "変換が完了しました。" }, messages);
+
+			outputTo(Path.Combine(dir, "out"));
+			Directory.CreateDirectory(Path.Combine(dir, "out"));
+			File.WriteAllText(Path.Combine(dir, "out", "in"), "a file where the output folder goes");
+			messages.Clear();
+			drop(input);
+			Assert.Equal(new[] { "変換が完了しました。" }, messages);
+			Assert.StartsWith(notes + " : ", Assert.Single(log));
+		}
+
+		[Fact]
 		public void OverwriteQuestionIsAnsweredPerFileForAllOrByCancel()
 		{
 			string input = Path.Combine(dir, "in"), output = Path.Combine(dir, "out", "in");

@@ -28,6 +28,22 @@ namespace Resizer.Tests
 		}
 
 		[Fact]
+		public void ASettingsFileWithABlankLineOrCutShortIsStillRead()
+		{
+			File.WriteAllText(Setting.getIniFile(), "setting.algorithm=Bilinear\n\nsetting.detectSubFolder=False\nsetting.filePattern=%f_%n.%E\nsetting.outp");
+			Setting.readIniFile();
+			File.Delete(Setting.getIniFile());
+
+			Assert.Equal(System.Drawing.Drawing2D.InterpolationMode.Bilinear, Setting.algorithm);
+			Assert.False(Setting.detectSubFolder);
+			Assert.Equal("%f_%n.%E", Setting.filePattern);
+			Assert.True(Setting.execlusiveTargetCopy);
+			Assert.Equal(75, Setting.jpgSetting.quality);
+			Assert.Equal("", Setting.inputFilePattern);
+			Assert.False(Setting.specifyOutputFolder);
+		}
+
+		[Fact]
 		public void OutputNameFollowsThePattern()
 		{
 			string root = Path.Combine(Path.GetTempPath(), "root"), output = Path.Combine(Path.GetTempPath(), "out");
