@@ -15,7 +15,7 @@ Public Class Form1
 
     Private cancel_process = False
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelectFiles.Click
+    Private Sub ButtonSelectFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelectFiles.Click
         ' A cancelled dialog keeps the list as it was.
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim filenames As Array = OpenFileDialog1.FileNames
@@ -134,11 +134,11 @@ Public Class Form1
         Dim parameters As New System.Drawing.Imaging.EncoderParameters(1)
         parameters.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, lCompression)
 
-        Dim jgpEncoder As System.Drawing.Imaging.ImageCodecInfo = GetEncoderInfo("image/jpeg")
-        image.Save(szFileName, jgpEncoder, parameters)
+        Dim jpegEncoder As System.Drawing.Imaging.ImageCodecInfo = GetEncoderInfo("image/jpeg")
+        image.Save(szFileName, jpegEncoder, parameters)
 
         parameters = Nothing
-        jgpEncoder = Nothing
+        jpegEncoder = Nothing
     End Sub
 
     Private Function GetEncoderInfo(ByVal mimeType As String) As System.Drawing.Imaging.ImageCodecInfo

@@ -574,8 +574,8 @@ namespace Resizer
                 return;
             }
             // このフォルダ配下の画像を取得
-            System.String[] patheo = Directory.GetFiles(path);
-            foreach (String p in patheo)
+            System.String[] files = Directory.GetFiles(path);
+            foreach (String p in files)
             {
                 fileList.Add(new InputFileInfo(p, rootpath));
             }
@@ -587,8 +587,8 @@ namespace Resizer
                 return;
             }
             // サブフォルダを再帰処理
-            System.String[] flders = Directory.GetDirectories(path);
-            foreach (String f in flders)
+            System.String[] folders = Directory.GetDirectories(path);
+            foreach (String f in folders)
             {
                 getFiles(fileList, f, rootpath);
             }
@@ -856,7 +856,7 @@ namespace Resizer
             // previous drop is cleared first.
             foreach (String folder in ((String[])(e.Data.GetData(DataFormats.FileDrop, false))))
             {
-                Console.WriteLine(folder.ToString());
+                Console.WriteLine(folder);
                 Setting.inputFolderPath.Add(folder);
             }
             // The conversion is started from a timer tick, not inside the DragDrop handler, so the

@@ -61,9 +61,9 @@ namespace resizer
                     //convert height to double
                     double height = Convert.ToDouble(bmps[i].Height);
                     //operation for resize to width 2000 needs to be double for calculation
-                    double resize_width = 2000 / width * height;
+                    double scaled_height = 2000 / width * height;
                     //convert calulations back to int
-                    int resize_height = Convert.ToInt32(resize_width);
+                    int resize_height = Convert.ToInt32(scaled_height);
                     //new bitmap based on values defined
                     Bitmap newBMP_0 = new Bitmap(bmps[i], 2000, resize_height);
                     //save bitmap with original name format and path
@@ -73,9 +73,9 @@ namespace resizer
                     newBMP_0.Dispose();
 
                     //operation for resize to width 800 needs to be double for calculation
-                    double resize_width_0 = 800 / width * height;
+                    double scaled_height_0 = 800 / width * height;
                     //convert calculations back to int
-                    int resize_height_0 = Convert.ToInt32(resize_width_0);
+                    int resize_height_0 = Convert.ToInt32(scaled_height_0);
                     
                     //store file name in string for manipulation
                     string new_nme_0 = files[i];
@@ -92,9 +92,9 @@ namespace resizer
                     newBMP_0_0.Dispose();
 
                     //operation for resize to width 500 needs to be double for calculation
-                    double resize_width_1 = 500 / width * height;
+                    double scaled_height_1 = 500 / width * height;
                     //convert calculations back to int
-                    int resize_height_1 = Convert.ToInt32(resize_width_1);
+                    int resize_height_1 = Convert.ToInt32(scaled_height_1);
                     //new bitmap based on values defined
                     Bitmap newBMP_0_1 = new Bitmap(bmps[i], 500, resize_height_1);
                     //save bitmap with manipulated file name
@@ -110,9 +110,9 @@ namespace resizer
                     //convert height to double
                     double height = Convert.ToDouble(bmps[i].Height);
                     //operation for resize to width 800 needs to be double for calculation
-                    double resize_width_0 = 800 / width * height;
+                    double scaled_height_0 = 800 / width * height;
                     //convert calculations back to int
-                    int resize_height_0 = Convert.ToInt32(resize_width_0);
+                    int resize_height_0 = Convert.ToInt32(scaled_height_0);
 
                     //store file name in string for manipulation
                     string new_nme_0 = files[i];
@@ -129,9 +129,9 @@ namespace resizer
                     newBMP_0_0.Dispose();
 
                     //operation for resize to width 500 needs to be double for calculation
-                    double resize_width_1 = 500 / width * height;
+                    double scaled_height_1 = 500 / width * height;
                     //convert calculations back to int
-                    int resize_height_1 = Convert.ToInt32(resize_width_1);
+                    int resize_height_1 = Convert.ToInt32(scaled_height_1);
                     //new bitmap based on values defined
                     Bitmap newBMP_0_1 = new Bitmap(bmps[i], 500, resize_height_1);
                     //save bitmap with manipulated file name
@@ -147,9 +147,9 @@ namespace resizer
                     //convert height to double
                     double height = Convert.ToDouble(bmps[i].Height);
                     //operation for resize to width 500 needs to be double for calculation
-                    double resize_width = 500 / width * height;
+                    double scaled_height = 500 / width * height;
                     //convert calculations back to int
-                    int resize_height = Convert.ToInt32(resize_width);
+                    int resize_height = Convert.ToInt32(scaled_height);
 
                     //store file name in string for manipulation
                     string new_nme = files[i];
