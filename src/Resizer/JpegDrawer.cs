@@ -16,7 +16,7 @@ namespace Resizer
 				if (info.FormatID == ImageFormat.Jpeg.Guid) jpegCodec = info;
 			}
 			EncoderParameters parameters = new EncoderParameters(1);
-			parameters.Param[0] = new EncoderParameter(Encoder.Quality, (long)Setting.jpgSetting.quality);
+			parameters.Param[0] = new EncoderParameter(Encoder.Quality, Setting.jpgSetting.quality);
 			image.Save(path, jpegCodec, parameters);
 		}
 	} // public class JpegDrawer : ImageDrawer

@@ -216,7 +216,7 @@ namespace Resizer
 					// image supplies the description.
 					foreach (ImageCodecInfo info in infos)
 					{
-						if (info.FormatID == ((Image)src).RawFormat.Guid)
+						if (info.FormatID == src.RawFormat.Guid)
 							isOriginalFileType = info.FormatDescription;
 					}
 					// Only the descriptions "JPEG", "PNG" and "BMP" keep their format. Anything
@@ -242,8 +242,7 @@ namespace Resizer
             string name = typeof(Setting).Assembly.Location;
             // The settings file path is the program's folder, cut at the last directory separator.
             // For example "C:\Tools\Resizer.exe" gives "C:\Tools\Resizer.ini".
-            string IniPath = name.Substring(0,name.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + "Resizer.ini";
-            return IniPath;
+            return name.Substring(0,name.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + "Resizer.ini";
         }
 
 		/// <summary>
